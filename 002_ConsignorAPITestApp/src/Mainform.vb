@@ -117,11 +117,11 @@ Public Class Mainform
         If txtShipmentID.Text.Length > 0 Then
             ' Convert.ToInt32 throws on text that is not a number; the box holds at most 10
             ' characters.
-            Dim nShipmentID As Integer = Convert.ToInt32(txtShipmentID.Text)
-            If nShipmentID > 0 Then
+            m_nShipmentID = Convert.ToInt32(txtShipmentID.Text)
+            If m_nShipmentID > 0 Then
                 Dim nResult As Integer
                 m_nStartTick = GetTickCount()
-                nResult = m_ConsignorAPI.getChildById(m_nShipmentHandle, 0, 1, nShipmentID)
+                nResult = m_ConsignorAPI.getChildById(m_nShipmentHandle, 0, 1, m_nShipmentID)
                 If nResult = 0 Then
                     nResult = m_ConsignorAPI.loadInProductionView(m_nShipmentHandle)
                 End If
@@ -414,8 +414,8 @@ Public Class Mainform
         Dim nSelectedProductID As Integer
         Dim nResult As Integer
 
-        nCurrentActorID = Convert.ToInt32(txtActorID.Text)
-        nSelectedProductID = Convert.ToInt32(txtProductID.Text)
+        nCurrentActorID = Convert.ToInt32(txtDummyActorID.Text)
+        nSelectedProductID = Convert.ToInt32(txtDummyProductID.Text)
 
         ' The dummy shipment is created once; later calls reuse the handle because it is no longer
         ' negative.
@@ -424,7 +424,7 @@ Public Class Mainform
             nResult = m_ConsignorAPI.addChild(m_nDummyShipmentHandle, 0, 1, -1)
             If nResult = 0 Then
                 Say("Shipment created. Handle = " & m_nDummyShipmentHandle.ToString)
-                m_ConsignorAPI.setValueInt32(m_nShipmentHandle, 2061, nSelectedProductID)
+                m_ConsignorAPI.setValueInt32(m_nDummyShipmentHandle, 2061, nSelectedProductID)
             End If
         End If
 
