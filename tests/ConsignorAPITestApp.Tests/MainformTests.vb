@@ -9,6 +9,8 @@ Public Class MainformTests
     Private Function OpenMainform() As Mainform
         Dim oForm As New Mainform()
         oForm.Show()
+        ' The window paints before the first click, as it does for its user.
+        Application.DoEvents()
         Find(Of CheckBox)(oForm, "chkSharedPath").Checked = True
         Find(Of TextBox)(oForm, "txtPath").Text = AppDomain.CurrentDomain.BaseDirectory
         Return oForm
@@ -263,12 +265,14 @@ Public Class MainformTests
         Dim oPanel As Panel = Find(Of Panel)(oForm, "pnlPV")
         Dim oStatus As ListBox = Find(Of ListBox)(oForm, "lvStatus")
         Dim bPanelVisible As Boolean = True
-        Click(oForm, "btnInitAPI")
-        Click(oForm, "btnShowPV")
-        Assert.True(WaitFor(oForm, "PV loaded."))
-        AddHandler oStatus.SelectedIndexChanged, Sub() bPanelVisible = oPanel.Visible
-
-        Assert.True(CloseMainform(oForm))
+        Try
+            Click(oForm, "btnInitAPI")
+            Click(oForm, "btnShowPV")
+            Assert.True(WaitFor(oForm, "PV loaded."))
+            AddHandler oStatus.SelectedIndexChanged, Sub() bPanelVisible = oPanel.Visible
+        Finally
+            Assert.True(CloseMainform(oForm))
+        End Try
         Assert.EndsWith(" --> Exit API done.", oStatus.Items(oStatus.Items.Count - 1).ToString())
         Assert.False(bPanelVisible)
     End Sub
