@@ -74,6 +74,12 @@ namespace APIExe
 			PROP_LOCATION_ID, PROP_STATUS_ID,
 		};
 
+		// The receiver's fields that validate requires.
+		private static readonly Dictionary<int, string> m_mapReceiverFields = new Dictionary<int, string>
+		{
+			{ PROP_ADDRESS_NAME_1, "name 1" }, { PROP_ADDRESS_POSTCODE, "postcode" }, { PROP_ADDRESS_COUNTRY_ISO_A2, "country code" },
+		};
+
 		// One number in the range of registered window messages.
 		private const int C_nEventMessageNumber = 0xC0DE;
 
@@ -396,10 +402,10 @@ namespace APIExe
 			ApiObject oReceiver = oShipment.m_lstChildren.Find(c => c.m_nKind == OBJ_KIND_ADDRESS && c.m_nSubkind == SUB_ADR_RECEIVER);
 
 			Dictionary<int, string> mapMissing = new Dictionary<int, string>();
-			foreach (int nField in new int[] { PROP_ADDRESS_NAME_1, PROP_ADDRESS_POSTCODE, PROP_ADDRESS_COUNTRY_ISO_A2 })
+			foreach (KeyValuePair<int, string> oField in m_mapReceiverFields)
 			{
-				if (oReceiver == null || String.IsNullOrEmpty(GetValue(oReceiver, nField)))
-					mapMissing[nField] = "The receiver's " + (nField == PROP_ADDRESS_NAME_1 ? "name 1" : nField == PROP_ADDRESS_POSTCODE ? "postcode" : "country code") + " is missing.";
+				if (oReceiver == null || String.IsNullOrEmpty(GetValue(oReceiver, oField.Key)))
+					mapMissing[oField.Key] = "The receiver's " + oField.Value + " is missing.";
 			}
 			if (!oShipment.m_lstChildren.Exists(c => c.m_nKind == OBJ_KIND_LINE))
 				mapMissing[PROP_SHIPMENT_LINES_COUNT] = "The shipment has no lines.";
@@ -417,11 +423,11 @@ namespace APIExe
 
 		// The price of a product for a shipment is its price per package times the packages of
 		// the shipment's lines, in units of 1/10000 as decimals travel.
-		private static string Price(Product oProduct, ApiObject oShipment)
+		private string Price(Product oProduct, ApiObject oShipment)
 		{
 			int nPackages = 0;
 			foreach (ApiObject oLine in oShipment.m_lstChildren.FindAll(c => c.m_nKind == OBJ_KIND_LINE))
-				nPackages += Convert.ToInt32(oLine.m_mapProps.ContainsKey(PROP_LINE_PACKAGES_COUNT) ? oLine.m_mapProps[PROP_LINE_PACKAGES_COUNT] : "0");
+				nPackages += Convert.ToInt32(GetValue(oLine, PROP_LINE_PACKAGES_COUNT) ?? "0");
 			return Convert.ToInt64(oProduct.m_dPrice * nPackages * 10000).ToString();
 		}
 
