@@ -6,6 +6,7 @@ using System.Text;
 
 
 using System.Threading;
+using System.Threading.Tasks;
 using System.Diagnostics;
 
 
@@ -68,11 +69,19 @@ namespace ConsignorAPIClassLib
 		{
 			String sParamOut = "";
 
-			int nRet = m_ApiHelper.CallApi("exitAPI",	"", ref sParamOut, true);
-			// The connection is closed and the helper dropped even when exitAPI fails, so initAPI
-			// can be called again afterwards.
-			m_ApiHelper.Disconnect();
-			m_ApiHelper = null;
+			int nRet;
+			try
+			{
+				nRet = m_ApiHelper.CallApi("exitAPI",	"", ref sParamOut, true);
+			}
+			finally
+			{
+				// The helper is dropped and the connection closed even when exitAPI fails or closing
+				// a broken pipe throws, so initAPI can be called again afterwards.
+				ConsignorApiHelper oApiHelper = m_ApiHelper;
+				m_ApiHelper = null;
+				oApiHelper.Disconnect();
+			}
 
 			return nRet;
 		}
@@ -656,6 +665,10 @@ namespace ConsignorAPIClassLib
 		private const string C_sPipeNamePrefix = "APIExe.";
 		private NamedPipeClientStream m_oPipe = null;
         private StreamWriter m_oPipeWriter = null;
+		// A read still waiting when a reply ended at the end of a read. It takes the start of the
+		// next reply.
+		private Task<int> m_oPendingRead = null;
+		private byte[] m_achPendingRead = new byte[4096];
 
 		// Methods -----------------------------------------
 
@@ -714,8 +727,15 @@ namespace ConsignorAPIClassLib
 				byte[] achBuffer = new byte[4096];
 				int nReadCount;
 
-				// One read takes at most 4095 bytes, so a reply is expected to fit in one read.
-				nReadCount = m_oPipe.Read(achBuffer, 0, 4095);
+				// One read takes at most 4095 bytes. A longer reply is read on below.
+				if (m_oPendingRead != null)
+				{
+					nReadCount = m_oPendingRead.Result;
+					Array.Copy(m_achPendingRead, achBuffer, nReadCount);
+					m_oPendingRead = null;
+				}
+				else
+					nReadCount = m_oPipe.Read(achBuffer, 0, 4095);
 
 				// If the first read returns nothing, it polls every 10 ms for up to 5 seconds.
 				// After that the call gives up and returns -1003.
@@ -731,26 +751,29 @@ namespace ConsignorAPIClassLib
 					while (nReadCount == 0 && System.DateTime.Now < dtStop);
 				}
 
+				// A read that fills its 4095 bytes may leave the rest of the reply in the pipe, so
+				// reads go on while the rest comes within 100 ms. The reply has no end mark.
+				for (int nLast = nReadCount; nLast == 4095; nReadCount += nLast)
+				{
+					m_oPendingRead = m_oPipe.ReadAsync(m_achPendingRead, 0, 4095);
+					if (!m_oPendingRead.Wait(100))
+						break;
+					nLast = m_oPendingRead.Result;
+					m_oPendingRead = null;
+					Array.Resize(ref achBuffer, nReadCount + nLast);
+					Array.Copy(m_achPendingRead, 0, achBuffer, nReadCount, nLast);
+				}
+
 				if (nReadCount > 0)
 				{
 					string sRet;
 
-					sRet = "";
+					// The reply is decoded with Encoding.Default, the way the writer encodes requests.
+					sRet = Encoding.Default.GetString(achBuffer, 0, nReadCount);
 
-					int index = 0;
-					while (index < nReadCount)
-					{
-						// Each byte becomes one char with the same code (0 to 255). The bytes are
-						// not decoded with Encoding.Default the way the writer encodes them, so
-						// non-ASCII text only comes back unchanged where the two agree.
-						char ch = (char)(achBuffer[index]);
-						sRet = sRet + ch;
-						index++;
-					}
-
-					sRet.Replace("\x10","");
-					sRet.Replace("\x13","");
-					sRet.Replace("\0","");
+					sRet = sRet.Replace("\x10","");
+					sRet = sRet.Replace("\x13","");
+					sRet = sRet.Replace("\0","");
 
 					// The reply starts with the status code. Reading it removes it from paramOut,
 					// so callers get only the remaining values, for example "0;42" leaves "42".

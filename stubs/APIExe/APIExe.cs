@@ -159,7 +159,7 @@ namespace APIExe
 		// once by the next, so the text read is split by the parameters of each request.
 		private void Serve(Stream oPipe)
 		{
-			StreamReader oReader = new StreamReader(oPipe, Encoding.UTF8);
+			StreamReader oReader = new StreamReader(oPipe, Encoding.Default);
 			char[] achBuffer = new char[4096];
 			string sIn = "";
 
@@ -178,10 +178,8 @@ namespace APIExe
 					string sReply = Call(sName, lstParams);
 					if (!m_lstNoReply.Contains(sName))
 					{
-						// One byte per char, as the library turns each byte into one char.
-						byte[] abReply = new byte[sReply.Length];
-						for (int i = 0; i < sReply.Length; i++)
-							abReply[i] = (byte)sReply[i];
+						// In the system code page, as the library writes and reads.
+						byte[] abReply = Encoding.Default.GetBytes(sReply);
 						oPipe.Write(abReply, 0, abReply.Length);
 						oPipe.Flush();
 					}

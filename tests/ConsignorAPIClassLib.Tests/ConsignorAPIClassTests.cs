@@ -161,6 +161,10 @@ namespace ConsignorAPIClassLib.Tests
 
 			Assert.Equal(ERR_NO_PROPERTY, m_oApi.getValueString(h, PROP_SHIPMENT_MESSAGE_TO_DRIVER, ref sValue));
 			Assert.Equal("", sValue);
+			// A reply longer than one read of the pipe comes back whole, and the next call reads its own.
+			Assert.Equal(0, m_oApi.setValueString(h, PROP_SHIPMENT_MESSAGE_TO_DRIVER, new string('x', 5000)));
+			Assert.Equal(0, m_oApi.getValueString(h, PROP_SHIPMENT_MESSAGE_TO_DRIVER, ref sValue));
+			Assert.Equal(new string('x', 5000), sValue);
 
 			Assert.Equal(0, m_oApi.setValueString(h, PROP_SHIPMENT_MESSAGE_TO_DRIVER, "ÅLESUND; ring twice"));
 			Assert.Equal(0, m_oApi.setValueBool(h, PROP_SHIPMENT_DANGEROUS, true));
