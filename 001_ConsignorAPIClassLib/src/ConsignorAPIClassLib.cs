@@ -61,7 +61,7 @@ namespace ConsignorAPIClassLib
 			}
 			else
 			{
-				return -1001;
+				return ConsignorConst.ERR_API_OBJECT_ALREADY_EXIST;
 			}
 		}
 
@@ -90,7 +90,7 @@ namespace ConsignorAPIClassLib
 		{
 			String sParamOut = "";
 			// The result is discarded. The connection stays open after this call.
-			int nRet = m_ApiHelper.CallApi("shutdownAPI",	"", ref sParamOut, true);
+			m_ApiHelper.CallApi("shutdownAPI",	"", ref sParamOut, true);
 		}
 
 		public int connectToServer()
@@ -480,7 +480,7 @@ namespace ConsignorAPIClassLib
 			}
 			catch
 			{
-				nRet = -1003;
+				nRet = ConsignorConst.ERR_COMMUNICATION;
 			}
 
 			return nRet;
@@ -690,9 +690,8 @@ namespace ConsignorAPIClassLib
 				m_oPipe.Connect();
 				m_oPipeWriter.AutoFlush = true;
 			}
-			catch (Exception ex)
+			catch (Exception)
 			{
-                string message = ex.Message;
 				return false;
 			}
 
@@ -789,14 +788,14 @@ namespace ConsignorAPIClassLib
 					}
 					catch
 					{
-						nRet = -1003;
+						nRet = ConsignorConst.ERR_COMMUNICATION;
 					}
 
 					return nRet;
 				}
 				else
 				{
-					return -1003;
+					return ConsignorConst.ERR_COMMUNICATION;
 				}
 			}
 			else
@@ -1017,12 +1016,12 @@ namespace ConsignorAPIClassLib
 			// The date packs into decimal digit slots: year ×10^13, month ×10^11, day ×10^9, hour
 			// ×10^7, minute ×10^5, second ×10^3, then milliseconds. For example, the time part
 			// 14:07:09.250 adds 140709250. Ticks beyond milliseconds are dropped.
-			nHelp = dtValue.Year * 10000000000000;
-			nHelp = nHelp + dtValue.Month * 100000000000;
-			nHelp = nHelp + dtValue.Day * 1000000000L;
-			nHelp = nHelp + dtValue.Hour * 10000000;
-			nHelp = nHelp + dtValue.Minute * 100000;
-			nHelp = nHelp + dtValue.Second * 1000;
+			nHelp = dtValue.Year * ConsignorConst.CnYearMultiplier;
+			nHelp = nHelp + dtValue.Month * ConsignorConst.CnMonthMultiplier;
+			nHelp = nHelp + dtValue.Day * ConsignorConst.CnDayMultiplier;
+			nHelp = nHelp + dtValue.Hour * ConsignorConst.CnHourMultiplier;
+			nHelp = nHelp + dtValue.Minute * ConsignorConst.CnMinuteMultiplier;
+			nHelp = nHelp + dtValue.Second * ConsignorConst.CnSecondMultiplier;
 			nHelp = nHelp + dtValue.Millisecond;
 
 			nValue = nHelp;
@@ -1042,13 +1041,13 @@ namespace ConsignorAPIClassLib
 			// This unpacks the slots written by SetParamDateTime. Each field is taken by
 			// subtracting the higher slots and dividing by its own factor. An out-of-range field
 			// makes the DateTime constructor throw.
-			lYear = (lHelp / 10000000000000) % 10000000000000;
-			lMonth = ((lHelp - lYear * 10000000000000) / 100000000000) % 100000000000;
-			lDay = ((lHelp - lYear * 10000000000000 - lMonth * 100000000000) / 1000000000) % 1000000000;
-			lHours = ((lHelp - lYear * 10000000000000 - lMonth * 100000000000 - lDay * 1000000000) / 10000000) % 10000000;
-			lMin  = ((lHelp - lYear * 10000000000000 - lMonth * 100000000000 - lDay * 1000000000 - lHours * 10000000) / 100000) % 100000;
-			lSec = ((lHelp - lYear * 10000000000000 - lMonth * 100000000000 - lDay * 1000000000 - lHours * 10000000 - lMin * 100000) / 1000) % 1000;
-			lMilli = (lHelp - lYear * 10000000000000 - lMonth * 100000000000 - lDay * 1000000000 - lHours * 10000000 - lMin * 100000 - lSec * 1000) % 1000;
+			lYear = (lHelp / ConsignorConst.CnYearMultiplier) % ConsignorConst.CnYearMultiplier;
+			lMonth = ((lHelp - lYear * ConsignorConst.CnYearMultiplier) / ConsignorConst.CnMonthMultiplier) % ConsignorConst.CnMonthMultiplier;
+			lDay = ((lHelp - lYear * ConsignorConst.CnYearMultiplier - lMonth * ConsignorConst.CnMonthMultiplier) / ConsignorConst.CnDayMultiplier) % ConsignorConst.CnDayMultiplier;
+			lHours = ((lHelp - lYear * ConsignorConst.CnYearMultiplier - lMonth * ConsignorConst.CnMonthMultiplier - lDay * ConsignorConst.CnDayMultiplier) / ConsignorConst.CnHourMultiplier) % ConsignorConst.CnHourMultiplier;
+			lMin  = ((lHelp - lYear * ConsignorConst.CnYearMultiplier - lMonth * ConsignorConst.CnMonthMultiplier - lDay * ConsignorConst.CnDayMultiplier - lHours * ConsignorConst.CnHourMultiplier) / ConsignorConst.CnMinuteMultiplier) % ConsignorConst.CnMinuteMultiplier;
+			lSec = ((lHelp - lYear * ConsignorConst.CnYearMultiplier - lMonth * ConsignorConst.CnMonthMultiplier - lDay * ConsignorConst.CnDayMultiplier - lHours * ConsignorConst.CnHourMultiplier - lMin * ConsignorConst.CnMinuteMultiplier) / ConsignorConst.CnSecondMultiplier) % ConsignorConst.CnSecondMultiplier;
+			lMilli = (lHelp - lYear * ConsignorConst.CnYearMultiplier - lMonth * ConsignorConst.CnMonthMultiplier - lDay * ConsignorConst.CnDayMultiplier - lHours * ConsignorConst.CnHourMultiplier - lMin * ConsignorConst.CnMinuteMultiplier - lSec * ConsignorConst.CnSecondMultiplier) % ConsignorConst.CnSecondMultiplier;
 
 			DateTime dtRetValue = new DateTime(Convert.ToInt32(lYear), Convert.ToInt32(lMonth), Convert.ToInt32(lDay), Convert.ToInt32(lHours), Convert.ToInt32(lMin), Convert.ToInt32(lSec), Convert.ToInt32(lMilli));
 
