@@ -121,7 +121,7 @@ Public Class Mainform
             If m_nShipmentID > 0 Then
                 Dim nResult As Integer
                 m_nStartTick = GetTickCount()
-                nResult = m_ConsignorAPI.getChildById(m_nShipmentHandle, 0, 1, m_nShipmentID)
+                nResult = m_ConsignorAPI.getChildById(m_nShipmentHandle, ConsignorConst.OBJ_HANDLE_APP_API, ConsignorConst.OBJ_KIND_SHIPMENT, m_nShipmentID)
                 If nResult = 0 Then
                     nResult = m_ConsignorAPI.loadInProductionView(m_nShipmentHandle)
                 End If
@@ -163,7 +163,7 @@ Public Class Mainform
 
         m_nShipmentID = -1 'Make a new shipment
 
-        nResult = m_ConsignorAPI.getValueInt32(0, 1010, m_nMessageFromAPI)
+        nResult = m_ConsignorAPI.getValueInt32(ConsignorConst.OBJ_HANDLE_APP_API, ConsignorConst.PROP_API_EVENT_MESSAGE_NUMBER, m_nMessageFromAPI)
 
         'Load PV
         Say("Loading PV")
@@ -192,56 +192,56 @@ Public Class Mainform
         Say("Setting the current actor")
         nSelectedActorID = Convert.ToInt32(txtActorID.Text)
         nSelectedProductID = Convert.ToInt32(txtProductID.Text)
-        m_ConsignorAPI.setValueInt32(0, 1007, nSelectedActorID)
-        m_ConsignorAPI.setValueBool(0, 1012, chkAttachReturnShipment.Checked)
-        m_ConsignorAPI.setValueBool(0, 1013, chkDisableProductSelection.Checked)
-        m_ConsignorAPI.setValueBool(0, 1014, chkDisableCodAmountChange.Checked)
+        m_ConsignorAPI.setValueInt32(ConsignorConst.OBJ_HANDLE_APP_API, ConsignorConst.PROP_API_CURRENT_ACTOR_ID, nSelectedActorID)
+        m_ConsignorAPI.setValueBool(ConsignorConst.OBJ_HANDLE_APP_API, ConsignorConst.PROP_API_ATTACH_RETURN_SHIPMENT, chkAttachReturnShipment.Checked)
+        m_ConsignorAPI.setValueBool(ConsignorConst.OBJ_HANDLE_APP_API, ConsignorConst.PROP_API_DISABLE_PRODUCT_SELECTION, chkDisableProductSelection.Checked)
+        m_ConsignorAPI.setValueBool(ConsignorConst.OBJ_HANDLE_APP_API, ConsignorConst.PROP_API_DISABLE_COD_AMOUNT_CHANGE, chkDisableCodAmountChange.Checked)
 
         'Add Shipment
         Say("Adding shipment child")
-        nResult = m_ConsignorAPI.addChild(m_nShipmentHandle, 0, 1, -1)
+        nResult = m_ConsignorAPI.addChild(m_nShipmentHandle, ConsignorConst.OBJ_HANDLE_APP_API, ConsignorConst.OBJ_KIND_SHIPMENT, -1)
         If nResult = 0 Then
             Say("Shipment created. Handle = " & m_nShipmentHandle.ToString)
             Say("Setting product")
-            m_ConsignorAPI.setValueInt32(m_nShipmentHandle, 9009, nSelectedProductID)
+            m_ConsignorAPI.setValueInt32(m_nShipmentHandle, ConsignorConst.PROP_PRODUCT_CONCEPT_ID, nSelectedProductID)
 
             'Delivery address
             Say("Getting receiver address")
-            nResult = m_ConsignorAPI.getChildBySubkind(nReceiverAddressHandle, m_nShipmentHandle, 2, 301)
+            nResult = m_ConsignorAPI.getChildBySubkind(nReceiverAddressHandle, m_nShipmentHandle, ConsignorConst.OBJ_KIND_ADDRESS, ConsignorConst.SUB_ADR_RECEIVER)
             If nResult = 0 Then
                 Say("Receiver addresss handle is " & nReceiverAddressHandle.ToString)
 
                 Say("Setting receiver address properties")
-                m_ConsignorAPI.setValueString(nReceiverAddressHandle, 3015, "Kari Testperson")
-                m_ConsignorAPI.setValueString(nReceiverAddressHandle, 3004, "ÅLESUND")
-                m_ConsignorAPI.setValueString(nReceiverAddressHandle, 3024, "Eksempelgata 1")
-                m_ConsignorAPI.setValueString(nReceiverAddressHandle, 3019, "6005")
-                m_ConsignorAPI.setValueString(nReceiverAddressHandle, 3005, "NO")
+                m_ConsignorAPI.setValueString(nReceiverAddressHandle, ConsignorConst.PROP_ADDRESS_NAME_1, "Kari Testperson")
+                m_ConsignorAPI.setValueString(nReceiverAddressHandle, ConsignorConst.PROP_ADDRESS_CITY, "ÅLESUND")
+                m_ConsignorAPI.setValueString(nReceiverAddressHandle, ConsignorConst.PROP_ADDRESS_STREET_ADDRESS_1, "Eksempelgata 1")
+                m_ConsignorAPI.setValueString(nReceiverAddressHandle, ConsignorConst.PROP_ADDRESS_POSTCODE, "6005")
+                m_ConsignorAPI.setValueString(nReceiverAddressHandle, ConsignorConst.PROP_ADDRESS_COUNTRY_ISO_A2, "NO")
             End If
 
             'Consignor address
             Say("Getting sender address")
-            nResult = m_ConsignorAPI.getChildBySubkind(nSenderAddressHandle, m_nShipmentHandle, 2, 302)
+            nResult = m_ConsignorAPI.getChildBySubkind(nSenderAddressHandle, m_nShipmentHandle, ConsignorConst.OBJ_KIND_ADDRESS, ConsignorConst.SUB_ADR_SENDER)
             If nResult = 0 Then
                 Say("Sender address handle is " & nSenderAddressHandle.ToString)
 
                 Say("Setting sender address properties")
-                m_ConsignorAPI.setValueString(nSenderAddressHandle, 3011, "")
-                m_ConsignorAPI.setValueString(nSenderAddressHandle, 3015, "VelroVik Norge AS")
-                m_ConsignorAPI.setValueString(nSenderAddressHandle, 3016, "")
-                m_ConsignorAPI.setValueString(nSenderAddressHandle, 3004, "Oslo")
-                m_ConsignorAPI.setValueString(nSenderAddressHandle, 3002, "")
-                m_ConsignorAPI.setValueString(nSenderAddressHandle, 3024, "Eksempelgata 1")
-                m_ConsignorAPI.setValueString(nSenderAddressHandle, 3025, "")
-                m_ConsignorAPI.setValueString(nSenderAddressHandle, 3019, "0580")
-                m_ConsignorAPI.setValueString(nSenderAddressHandle, 3020, "")
-                m_ConsignorAPI.setValueString(nSenderAddressHandle, 3022, "")
-                m_ConsignorAPI.setValueString(nSenderAddressHandle, 3021, "")
-                m_ConsignorAPI.setValueString(nSenderAddressHandle, 3014, "")
-                m_ConsignorAPI.setValueString(nSenderAddressHandle, 3010, "")
-                m_ConsignorAPI.setValueString(nSenderAddressHandle, 3018, "")
-                m_ConsignorAPI.setValueString(nSenderAddressHandle, 3012, "")
-                m_ConsignorAPI.setValueString(nSenderAddressHandle, 3005, "NO")
+                m_ConsignorAPI.setValueString(nSenderAddressHandle, ConsignorConst.PROP_ADDRESS_ERP_REFERENCE, "")
+                m_ConsignorAPI.setValueString(nSenderAddressHandle, ConsignorConst.PROP_ADDRESS_NAME_1, "VelroVik Norge AS")
+                m_ConsignorAPI.setValueString(nSenderAddressHandle, ConsignorConst.PROP_ADDRESS_NAME_2, "")
+                m_ConsignorAPI.setValueString(nSenderAddressHandle, ConsignorConst.PROP_ADDRESS_CITY, "Oslo")
+                m_ConsignorAPI.setValueString(nSenderAddressHandle, ConsignorConst.PROP_ADDRESS_ATTENTION, "")
+                m_ConsignorAPI.setValueString(nSenderAddressHandle, ConsignorConst.PROP_ADDRESS_STREET_ADDRESS_1, "Eksempelgata 1")
+                m_ConsignorAPI.setValueString(nSenderAddressHandle, ConsignorConst.PROP_ADDRESS_STREET_ADDRESS_2, "")
+                m_ConsignorAPI.setValueString(nSenderAddressHandle, ConsignorConst.PROP_ADDRESS_POSTCODE, "0580")
+                m_ConsignorAPI.setValueString(nSenderAddressHandle, ConsignorConst.PROP_ADDRESS_POST_OFFICE_BOX, "")
+                m_ConsignorAPI.setValueString(nSenderAddressHandle, ConsignorConst.PROP_ADDRESS_POST_OFFICE_BOX_POSTCODE, "")
+                m_ConsignorAPI.setValueString(nSenderAddressHandle, ConsignorConst.PROP_ADDRESS_POST_OFFICE_BOX_CITY, "")
+                m_ConsignorAPI.setValueString(nSenderAddressHandle, ConsignorConst.PROP_ADDRESS_MOBILE, "")
+                m_ConsignorAPI.setValueString(nSenderAddressHandle, ConsignorConst.PROP_ADDRESS_EMAIL, "")
+                m_ConsignorAPI.setValueString(nSenderAddressHandle, ConsignorConst.PROP_ADDRESS_PHONE, "")
+                m_ConsignorAPI.setValueString(nSenderAddressHandle, ConsignorConst.PROP_ADDRESS_FAX, "")
+                m_ConsignorAPI.setValueString(nSenderAddressHandle, ConsignorConst.PROP_ADDRESS_COUNTRY_ISO_A2, "NO")
             End If
 
             'Add shipment lines
@@ -257,7 +257,7 @@ Public Class Mainform
             Dim d1 As Date = Now
 
             'Get the value date
-            nResult = m_ConsignorAPI.getChildBySubkind(nH2OHandle, m_nShipmentHandle, 28, 28000)
+            nResult = m_ConsignorAPI.getChildBySubkind(nH2OHandle, m_nShipmentHandle, ConsignorConst.OBJ_KIND_SHIPMENT_REFERENCE, ConsignorConst.SUB_SHIPMENT_REFERENCE_PICKUP_START_DATETIME)
 
             ' d1 is preset to Now and is logged only when the read succeeds.
             nResult = m_ConsignorAPI.getValueDate(nH2OHandle, 28000, d1)
@@ -271,14 +271,14 @@ Public Class Mainform
                 ' The amount is parsed only when its box is checked, using the current culture.
                 ' Text that cannot be parsed throws before the price child is created.
                 dPrice1 = Convert.ToDecimal(tbPrice1.Text)
-                nResult = m_ConsignorAPI.addChild(nPrice1Handle, m_nShipmentHandle, 3, 401)
+                nResult = m_ConsignorAPI.addChild(nPrice1Handle, m_nShipmentHandle, ConsignorConst.OBJ_KIND_AMOUNT, ConsignorConst.SUB_AMT_PRICE1)
                 If nResult = 0 Then
                     Say("Price1 handle is " & nPrice1Handle.ToString)
                     Say("Setting Price1 properties")
-                    m_ConsignorAPI.setValueDec(nPrice1Handle, 4002, dPrice1)
+                    m_ConsignorAPI.setValueDec(nPrice1Handle, ConsignorConst.PROP_AMOUNT_AMOUNT, dPrice1)
                     ' With an empty currency box no currency is set on the price.
                     If tbPrice1Currency.Text.Length <> 0 Then
-                        m_ConsignorAPI.setValueString(nPrice1Handle, 4003, tbPrice1Currency.Text)
+                        m_ConsignorAPI.setValueString(nPrice1Handle, ConsignorConst.PROP_AMOUNT_CURRENCY_CODE, tbPrice1Currency.Text)
                     End If
                 End If
             End If
@@ -286,13 +286,13 @@ Public Class Mainform
             'Price2
             If chkPrice2.Checked Then
                 dPrice2 = Convert.ToDecimal(tbPrice2.Text)
-                nResult = m_ConsignorAPI.addChild(nPrice2Handle, m_nShipmentHandle, 3, 402)
+                nResult = m_ConsignorAPI.addChild(nPrice2Handle, m_nShipmentHandle, ConsignorConst.OBJ_KIND_AMOUNT, ConsignorConst.SUB_AMT_PRICE2)
                 If nResult = 0 Then
                     Say("Price2 handle is " & nPrice2Handle.ToString)
                     Say("Setting Price2 properties")
-                    m_ConsignorAPI.setValueDec(nPrice2Handle, 4002, dPrice2)
+                    m_ConsignorAPI.setValueDec(nPrice2Handle, ConsignorConst.PROP_AMOUNT_AMOUNT, dPrice2)
                     If tbPrice2Currency.Text.Length <> 0 Then
-                        m_ConsignorAPI.setValueString(nPrice2Handle, 4003, tbPrice2Currency.Text)
+                        m_ConsignorAPI.setValueString(nPrice2Handle, ConsignorConst.PROP_AMOUNT_CURRENCY_CODE, tbPrice2Currency.Text)
                     End If
                 End If
             End If
@@ -300,13 +300,13 @@ Public Class Mainform
             'Fixed price
             If chkFixedPrice.Checked Then
                 dFixedPrice = Convert.ToDecimal(tbFixedPrice.Text)
-                nResult = m_ConsignorAPI.addChild(nFixedPriceHandle, m_nShipmentHandle, 3, 409)
+                nResult = m_ConsignorAPI.addChild(nFixedPriceHandle, m_nShipmentHandle, ConsignorConst.OBJ_KIND_AMOUNT, ConsignorConst.SUB_AMT_FIXED)
                 If nResult = 0 Then
                     Say("Fixed price handle is " & nFixedPriceHandle.ToString)
                     Say("Setting fixed price properties")
-                    m_ConsignorAPI.setValueDec(nFixedPriceHandle, 4002, dFixedPrice)
+                    m_ConsignorAPI.setValueDec(nFixedPriceHandle, ConsignorConst.PROP_AMOUNT_AMOUNT, dFixedPrice)
                     If tbFixedPriceCurrency.Text.Length <> 0 Then
-                        m_ConsignorAPI.setValueString(nFixedPriceHandle, 4003, tbFixedPriceCurrency.Text)
+                        m_ConsignorAPI.setValueString(nFixedPriceHandle, ConsignorConst.PROP_AMOUNT_CURRENCY_CODE, tbFixedPriceCurrency.Text)
                     End If
                 End If
             End If
@@ -314,19 +314,19 @@ Public Class Mainform
             'Cod
             If chkCod.Checked Then
                 dCod = Convert.ToDecimal(tbCod.Text)
-                nResult = m_ConsignorAPI.addChild(nCodHandle, m_nShipmentHandle, 3, 405)
+                nResult = m_ConsignorAPI.addChild(nCodHandle, m_nShipmentHandle, ConsignorConst.OBJ_KIND_AMOUNT, ConsignorConst.SUB_AMT_COD)
                 If nResult = 0 Then
                     Say("Cod amount handle is " & nCodHandle.ToString)
                     Say("Setting cod amount properties")
-                    m_ConsignorAPI.setValueDec(nCodHandle, 4002, dCod)
+                    m_ConsignorAPI.setValueDec(nCodHandle, ConsignorConst.PROP_AMOUNT_AMOUNT, dCod)
                     If tbCodCurrency.Text.Length <> 0 Then
-                        m_ConsignorAPI.setValueString(nCodHandle, 4003, tbCodCurrency.Text)
+                        m_ConsignorAPI.setValueString(nCodHandle, ConsignorConst.PROP_AMOUNT_CURRENCY_CODE, tbCodCurrency.Text)
                     End If
                 End If
             End If
 
             nResult = m_ConsignorAPI.addChild(nValueDateHandle, m_nShipmentHandle, 4005, 12)
-            m_ConsignorAPI.setValueDec(nValueDateHandle, 4002, 234)
+            m_ConsignorAPI.setValueDec(nValueDateHandle, ConsignorConst.PROP_AMOUNT_AMOUNT, 234)
 
             m_nStopTick = GetTickCount()
             Say("Creating shipment took " & (m_nStopTick - m_nStartTick).ToString & " ms.")
@@ -348,17 +348,17 @@ Public Class Mainform
     ''' <summary>
     ''' Packs the date into decimal digit fields YYYYMMDDhhmmssfff, so the values sort in time
     ''' order. The time part 14:07:09.123 gives 140000000 + 700000 + 9000 + 123 = 140709123. Each
-    ''' part is multiplied by a Long literal, so a four-digit year times 10^13 stays in range.
+    ''' part is multiplied by a Long constant, so a four-digit year times 10^13 stays in range.
     ''' </summary>
     Private Function DateToInt64(ByVal dtDateTime As DateTime) As Long
 
-        Dim nYears As Long = dtDateTime.Year * 10000000000000L
-        Dim nMonths As Long = dtDateTime.Month * 100000000000L
-        Dim nDays As Long = dtDateTime.Day * 1000000000L
-        Dim nHours As Long = dtDateTime.Hour * 10000000L
-        Dim nMinutes As Long = dtDateTime.Minute * 100000L
-        Dim nSeconds As Long = dtDateTime.Second * 1000L
-        Dim nMillis As Long = dtDateTime.Millisecond * 1L
+        Dim nYears As Long = dtDateTime.Year * ConsignorConst.CnYearMultiplier
+        Dim nMonths As Long = dtDateTime.Month * ConsignorConst.CnMonthMultiplier
+        Dim nDays As Long = dtDateTime.Day * ConsignorConst.CnDayMultiplier
+        Dim nHours As Long = dtDateTime.Hour * ConsignorConst.CnHourMultiplier
+        Dim nMinutes As Long = dtDateTime.Minute * ConsignorConst.CnMinuteMultiplier
+        Dim nSeconds As Long = dtDateTime.Second * ConsignorConst.CnSecondMultiplier
+        Dim nMillis As Long = dtDateTime.Millisecond * ConsignorConst.CnMiliSecondMultiplier
 
         Return nYears + nMonths + nDays + nHours + nMinutes + nSeconds + nMillis
 
@@ -378,20 +378,20 @@ Public Class Mainform
 
         'Add a line
         Say("Adding a shipment line")
-        nResult = m_ConsignorAPI.addChild(lineHandle, m_nShipmentHandle, 4, -1)
+        nResult = m_ConsignorAPI.addChild(lineHandle, m_nShipmentHandle, ConsignorConst.OBJ_KIND_LINE, -1)
         If nResult = 0 Then
             Say("Line handle is " & lineHandle.ToString)
 
             'Set number of packages
-            m_ConsignorAPI.setValueInt32(lineHandle, 5007, nPackagesPerLine)
+            m_ConsignorAPI.setValueInt32(lineHandle, ConsignorConst.PROP_LINE_PACKAGES_COUNT, nPackagesPerLine)
 
             'Set line type to "collie"
             m_ConsignorAPI.setValueInt32(lineHandle, 5013, 1000)
             ' Dimensions of zero or less are not sent, so the line keeps whatever value the API
             ' gives it.
-            If nLength > 0 Then m_ConsignorAPI.setValueInt32(lineHandle, 5005, nLength)
-            If nWidth > 0 Then m_ConsignorAPI.setValueInt32(lineHandle, 5012, nWidth)
-            If nHeight > 0 Then m_ConsignorAPI.setValueInt32(lineHandle, 5004, nHeight)
+            If nLength > 0 Then m_ConsignorAPI.setValueInt32(lineHandle, ConsignorConst.PROP_LINE_LENGTH_MM, nLength)
+            If nWidth > 0 Then m_ConsignorAPI.setValueInt32(lineHandle, ConsignorConst.PROP_LINE_WIDTH_MM, nWidth)
+            If nHeight > 0 Then m_ConsignorAPI.setValueInt32(lineHandle, ConsignorConst.PROP_LINE_HEIGHT_MM, nHeight)
         End If
 
         Return nResult
@@ -420,11 +420,11 @@ Public Class Mainform
         ' The dummy shipment is created once; later calls reuse the handle because it is no longer
         ' negative.
         If m_nDummyShipmentHandle < 0 Then
-            m_ConsignorAPI.setValueInt32(0, 1007, nCurrentActorID)
-            nResult = m_ConsignorAPI.addChild(m_nDummyShipmentHandle, 0, 1, -1)
+            m_ConsignorAPI.setValueInt32(ConsignorConst.OBJ_HANDLE_APP_API, ConsignorConst.PROP_API_CURRENT_ACTOR_ID, nCurrentActorID)
+            nResult = m_ConsignorAPI.addChild(m_nDummyShipmentHandle, ConsignorConst.OBJ_HANDLE_APP_API, ConsignorConst.OBJ_KIND_SHIPMENT, -1)
             If nResult = 0 Then
                 Say("Shipment created. Handle = " & m_nDummyShipmentHandle.ToString)
-                m_ConsignorAPI.setValueInt32(m_nDummyShipmentHandle, 2061, nSelectedProductID)
+                m_ConsignorAPI.setValueInt32(m_nDummyShipmentHandle, ConsignorConst.PROP_SHIPMENT_PRODUCT_ID, nSelectedProductID)
             End If
         End If
 
@@ -439,17 +439,17 @@ Public Class Mainform
         ' m_nMessageFromAPI holds 0 until ShowPV or Button1_Click reads it from the API.
         If m.Msg = m_nMessageFromAPI Then
             Select Case m.WParam
-                Case &H1
+                Case ConsignorConst.EVENT_PRODUCTION_VIEW_OPENED
                     ' The elapsed time is measured from the last m_nStartTick, which ShowPV or the
                     ' shipment load set.
                     m_nStopTick = GetTickCount()
                     m_PVIsLoaded = True
                     Say("PV loaded." & GetTimeMs())
                     LoadShipmentinPV()
-                Case &H2
-                Case &H3
-                Case &H4
-                Case &H5
+                Case ConsignorConst.EVENT_PRODUCTION_VIEW_GOT_FOCUS
+                Case ConsignorConst.EVENT_PRODUCTION_VIEW_LEFT_FIRST
+                Case ConsignorConst.EVENT_PRODUCTION_VIEW_LEFT_LAST
+                Case ConsignorConst.EVENT_PRODUCTION_VIEW_SHIPMENT_LOADED
                     m_nStopTick = GetTickCount()
                     Say("Shipment loaded." & GetTimeMs())
                     frmWait.Hide()
@@ -475,7 +475,7 @@ Public Class Mainform
 
         If Not m_PVIsLoaded Then
             m_nStartTick = GetTickCount()
-            m_ConsignorAPI.setValueInt32(0, 1007, nCurrentActorID)
+            m_ConsignorAPI.setValueInt32(ConsignorConst.OBJ_HANDLE_APP_API, ConsignorConst.PROP_API_CURRENT_ACTOR_ID, nCurrentActorID)
             ' The view is embedded in pnlPV, and Me.Handle is given as the window that receives
             ' the API's load messages in WndProc.
             nResult = m_ConsignorAPI.openProductionView(pnlPV.Handle, Me.Handle, 0)
@@ -485,7 +485,7 @@ Public Class Mainform
                 m_PVIsVisible = True
                 m_PVIsLoaded = True
 
-                nResult = m_ConsignorAPI.getValueInt32(0, 1010, m_nMessageFromAPI)
+                nResult = m_ConsignorAPI.getValueInt32(ConsignorConst.OBJ_HANDLE_APP_API, ConsignorConst.PROP_API_EVENT_MESSAGE_NUMBER, m_nMessageFromAPI)
                 If nResult = 0 Then
                 End If
             End If
@@ -521,7 +521,7 @@ Public Class Mainform
 
         Dim nResult As Integer
 
-        m_ConsignorAPI.setValueInt32(0, 1007, 63)
+        m_ConsignorAPI.setValueInt32(ConsignorConst.OBJ_HANDLE_APP_API, ConsignorConst.PROP_API_CURRENT_ACTOR_ID, 63)
         nResult = m_ConsignorAPI.openProductionView(pnlPV.Handle, Me.Handle, 0)
         Application.DoEvents()
 
@@ -540,20 +540,20 @@ Public Class Mainform
 
         ' Walks every location from the root and, inside each one, every actor, using the counts
         ' the API reports.
-        nResult = m_ConsignorAPI.getChild(nLocationID, 0, 0)
-        m_ConsignorAPI.getValueInt32(nLocationID, 1009, nLocationCount)
+        nResult = m_ConsignorAPI.getChild(nLocationID, ConsignorConst.OBJ_HANDLE_APP_API, ConsignorConst.OBJ_KIND_APP_API)
+        m_ConsignorAPI.getValueInt32(nLocationID, ConsignorConst.PROP_API_LOCATIONS_COUNT, nLocationCount)
 
         For i As Integer = 0 To nLocationCount - 1
 
-            nResult = m_ConsignorAPI.getChildByIndex(nSubkindID, nLocationID, 16, i)
-            m_ConsignorAPI.getValueString(nSubkindID, 16002, cName)
+            nResult = m_ConsignorAPI.getChildByIndex(nSubkindID, nLocationID, ConsignorConst.OBJ_KIND_LOCATION, i)
+            m_ConsignorAPI.getValueString(nSubkindID, ConsignorConst.PROP_LOCATION_NAME, cName)
             Say("Location " & i.ToString & " = " & cName)
 
-            m_ConsignorAPI.getValueInt32(nSubkindID, 16003, nActorCount)
+            m_ConsignorAPI.getValueInt32(nSubkindID, ConsignorConst.PROP_LOCATION_ACTORS_COUNT, nActorCount)
 
             For n As Integer = 0 To nActorCount - 1
-                nResult = m_ConsignorAPI.getChildByIndex(nActorID, nSubkindID, 15, n)
-                nResult = m_ConsignorAPI.getValueString(nActorID, 15002, cID)
+                nResult = m_ConsignorAPI.getChildByIndex(nActorID, nSubkindID, ConsignorConst.OBJ_KIND_ACTOR, n)
+                nResult = m_ConsignorAPI.getValueString(nActorID, ConsignorConst.PROP_ACTOR_NAME, cID)
                 Say("  Actor " & n.ToString & " = " & cID)
             Next
 
