@@ -152,7 +152,7 @@ Public Class Mainform
         Dim nPrice2Handle As Integer
         Dim nFixedPriceHandle As Integer
         Dim nCodHandle As Integer
-        Dim nH2OHandle As Integer
+        Dim nShipmentReferenceHandle As Integer
         Dim nNoOfLines As Integer
         Dim nSelectedProductID As Integer
         Dim nSelectedActorID As Integer
@@ -254,15 +254,15 @@ Public Class Mainform
 
             Next
 
-            Dim d1 As Date = Now
+            Dim dtValueDate As Date = Now
 
             'Get the value date
-            nResult = m_ConsignorAPI.getChildBySubkind(nH2OHandle, m_nShipmentHandle, ConsignorConst.OBJ_KIND_SHIPMENT_REFERENCE, ConsignorConst.SUB_SHIPMENT_REFERENCE_PICKUP_START_DATETIME)
+            nResult = m_ConsignorAPI.getChildBySubkind(nShipmentReferenceHandle, m_nShipmentHandle, ConsignorConst.OBJ_KIND_SHIPMENT_REFERENCE, ConsignorConst.SUB_SHIPMENT_REFERENCE_PICKUP_START_DATETIME)
 
-            ' d1 is preset to Now and is logged only when the read succeeds.
-            nResult = m_ConsignorAPI.getValueDate(nH2OHandle, 28000, d1)
+            ' dtValueDate is preset to Now and is logged only when the read succeeds.
+            nResult = m_ConsignorAPI.getValueDate(nShipmentReferenceHandle, 28000, dtValueDate)
             If nResult = 0 Then
-                Say("Get value date: " & d1.ToString)
+                Say("Get value date: " & dtValueDate.ToString)
             End If
 
             'Set prices
@@ -365,10 +365,10 @@ Public Class Mainform
     End Function
 
     ''' <summary>
-    ''' The parameter shadows the field of the same name. All text boxes are parsed before the line
-    ''' is added, so bad input throws without creating a child.
+    ''' All text boxes are parsed before the line is added, so bad input throws without creating a
+    ''' child.
     ''' </summary>
-    Private Function AddLineToShipment(ByRef m_nShipmentHandle As Integer, ByRef lineHandle As Integer) As Integer
+    Private Function AddLineToShipment(ByRef nShipmentHandle As Integer, ByRef lineHandle As Integer) As Integer
         'Set package dimensions
         Dim nHeight As Integer = Convert.ToInt32(txtHeight.Text)
         Dim nWidth As Integer = Convert.ToInt32(txtWidth.Text)
@@ -378,7 +378,7 @@ Public Class Mainform
 
         'Add a line
         Say("Adding a shipment line")
-        nResult = m_ConsignorAPI.addChild(lineHandle, m_nShipmentHandle, ConsignorConst.OBJ_KIND_LINE, -1)
+        nResult = m_ConsignorAPI.addChild(lineHandle, nShipmentHandle, ConsignorConst.OBJ_KIND_LINE, -1)
         If nResult = 0 Then
             Say("Line handle is " & lineHandle.ToString)
 
@@ -467,8 +467,8 @@ Public Class Mainform
         Dim nResult As Integer
         Dim nCurrentActorID As Integer
         Dim nSelectedProductID As Integer
-        Dim n1 As Integer
-        Dim n2 As Integer
+        Dim nTickBeforeShow As Integer
+        Dim nTickAfterShow As Integer
 
         nCurrentActorID = Convert.ToInt32(txtActorID.Text)
         nSelectedProductID = Convert.ToInt32(txtProductID.Text)
@@ -493,12 +493,12 @@ Public Class Mainform
             ' Once the view has been opened, later calls only show the panel again and load the
             ' dummy shipment; they never reopen the view.
             If Not m_PVIsVisible Then
-                n1 = GetTickCount()
-                m_nStartTick = n1
+                nTickBeforeShow = GetTickCount()
+                m_nStartTick = nTickBeforeShow
 
                 pnlPV.Visible = True
-                n2 = GetTickCount()
-                Say("Show PV. Time elapsed " & (n2 - n1).ToString & " ms.")
+                nTickAfterShow = GetTickCount()
+                Say("Show PV. Time elapsed " & (nTickAfterShow - nTickBeforeShow).ToString & " ms.")
 
                 If m_nDummyShipmentHandle < 0 Then
                     GetDummyShipment()
@@ -529,43 +529,39 @@ Public Class Mainform
 
     Private Sub Button2_Click(sender As System.Object, e As System.EventArgs) Handles Button2.Click
         Dim nResult As Integer
-        Dim nLocationID As Integer
-        Dim nActorID As Integer
-        Dim nSubkindID As Integer
+        Dim nApiHandle As Integer
+        Dim nActorHandle As Integer
+        Dim nLocationHandle As Integer
         Dim cName As String = String.Empty
-        Dim cID As String = String.Empty
+        Dim cActorName As String = String.Empty
 
         Dim nLocationCount As Integer
         Dim nActorCount As Integer
 
         ' Walks every location from the root and, inside each one, every actor, using the counts
         ' the API reports.
-        nResult = m_ConsignorAPI.getChild(nLocationID, ConsignorConst.OBJ_HANDLE_APP_API, ConsignorConst.OBJ_KIND_APP_API)
-        m_ConsignorAPI.getValueInt32(nLocationID, ConsignorConst.PROP_API_LOCATIONS_COUNT, nLocationCount)
+        nResult = m_ConsignorAPI.getChild(nApiHandle, ConsignorConst.OBJ_HANDLE_APP_API, ConsignorConst.OBJ_KIND_APP_API)
+        m_ConsignorAPI.getValueInt32(nApiHandle, ConsignorConst.PROP_API_LOCATIONS_COUNT, nLocationCount)
 
         For i As Integer = 0 To nLocationCount - 1
 
-            nResult = m_ConsignorAPI.getChildByIndex(nSubkindID, nLocationID, ConsignorConst.OBJ_KIND_LOCATION, i)
-            m_ConsignorAPI.getValueString(nSubkindID, ConsignorConst.PROP_LOCATION_NAME, cName)
+            nResult = m_ConsignorAPI.getChildByIndex(nLocationHandle, nApiHandle, ConsignorConst.OBJ_KIND_LOCATION, i)
+            m_ConsignorAPI.getValueString(nLocationHandle, ConsignorConst.PROP_LOCATION_NAME, cName)
             Say("Location " & i.ToString & " = " & cName)
 
-            m_ConsignorAPI.getValueInt32(nSubkindID, ConsignorConst.PROP_LOCATION_ACTORS_COUNT, nActorCount)
+            m_ConsignorAPI.getValueInt32(nLocationHandle, ConsignorConst.PROP_LOCATION_ACTORS_COUNT, nActorCount)
 
             For n As Integer = 0 To nActorCount - 1
-                nResult = m_ConsignorAPI.getChildByIndex(nActorID, nSubkindID, ConsignorConst.OBJ_KIND_ACTOR, n)
-                nResult = m_ConsignorAPI.getValueString(nActorID, ConsignorConst.PROP_ACTOR_NAME, cID)
-                Say("  Actor " & n.ToString & " = " & cID)
+                nResult = m_ConsignorAPI.getChildByIndex(nActorHandle, nLocationHandle, ConsignorConst.OBJ_KIND_ACTOR, n)
+                nResult = m_ConsignorAPI.getValueString(nActorHandle, ConsignorConst.PROP_ACTOR_NAME, cActorName)
+                Say("  Actor " & n.ToString & " = " & cActorName)
             Next
 
         Next
 
     End Sub
 
-    ''' <summary>
-    ''' This handler is wired to btnSaveShipment and calls save; printing is done by submit in
-    ''' btnPrintShipment_Click.
-    ''' </summary>
-    Private Sub btnPrint_Click(sender As System.Object, e As System.EventArgs) Handles btnSaveShipment.Click
+    Private Sub btnSaveShipment_Click(sender As System.Object, e As System.EventArgs) Handles btnSaveShipment.Click
 
         Dim nResult As Integer
 
